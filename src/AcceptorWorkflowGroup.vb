@@ -1,0 +1,3 @@
+Public NotInheritable Class AcceptorWorkflowGroup
+    Public Id As Integer
+End Class

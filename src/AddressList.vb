@@ -1,0 +1,3 @@
+Public NotInheritable Class AddressList
+    Public adressen As List(Of EntityId)
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class Applicant
+    Public Id As Integer
+End Class

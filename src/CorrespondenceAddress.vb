@@ -1,0 +1,3 @@
+Public NotInheritable Class CorrespondenceAddress
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class CustomerFileList
+    Public klantdossiers As List(Of DossierRecord)
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class ExistingProposal
+    Public Id As Integer
+End Class

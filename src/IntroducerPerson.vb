@@ -1,0 +1,3 @@
+Public NotInheritable Class IntroducerPerson
+    Public Id As Integer
+End Class

@@ -1,0 +1,4 @@
+Public NotInheritable Class NameKindRecord
+    Public [type] As String
+    Public Name As String
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class PrivateApplicantGroup
+    Public particulier As List(Of ClientEntry)
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class SourceReference
+    Public Id As Integer
+End Class

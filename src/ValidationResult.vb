@@ -1,0 +1,3 @@
+Public NotInheritable Class ValidationResult
+    Public Property errors As ErrorDetails()
+End Class
