@@ -349,7 +349,7 @@ Friend NotInheritable Class DossierExporter
                 ' in this class sets the first set back.
                 If _clientIdentifier = StringPool.GetString(-1662336241) Then
                     _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
-                    _generalSettings.Host = PasswordCodec.dk(AppSettingsAccess.AppSettings.Password2)
+                    _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
                     _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
                 End If
 
@@ -645,7 +645,7 @@ Friend NotInheritable Class DossierExporter
 
                     If _clientIdentifier = StringPool.GetString(-1662336241) Then
                         _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
-                        _generalSettings.Host = PasswordCodec.dk(AppSettingsAccess.AppSettings.Password2)
+                        _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
                         _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
                     End If
 

@@ -1,4 +1,6 @@
 Imports System.Data.Odbc
+Imports System.Globalization
+Imports System.Reflection
 Imports System.Text.RegularExpressions
 
 Public NotInheritable Class OdbcDatabase
@@ -86,6 +88,35 @@ Public NotInheritable Class OdbcDatabase
             End If
         End If
         Return result
+    End Function
+
+    ' Fills the public fields of target from the columns of the same names in the first row that
+    ' sql gives for id, and tells whether there was a row. A field of a class type gets a new
+    ' instance of that class that carries the column's value as its Id.
+    Private Function FillFromRow(ByVal sql As String, ByVal id As Long, ByVal target As Object) As Boolean
+        Dim table As New DataTable()
+        If OpenConnection() Then
+            Dim command As New OdbcCommand(sql, Connection)
+            command.Parameters.AddWithValue("@id", id)
+            Dim adapter As New OdbcDataAdapter(command)
+            adapter.Fill(table)
+            command.Dispose()
+        End If
+        If table.Rows.Count = 0 Then Return False
+        For Each column As DataColumn In table.Columns
+            Dim field As FieldInfo = target.GetType().GetField(column.ColumnName, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+            Dim value As Object = table.Rows(0)(column)
+            If field IsNot Nothing AndAlso Not IsDBNull(value) Then
+                If field.FieldType Is GetType(String) OrElse field.FieldType.IsValueType Then
+                    field.SetValue(target, Convert.ChangeType(value, field.FieldType, CultureInfo.InvariantCulture))
+                Else
+                    Dim reference As Object = Activator.CreateInstance(field.FieldType)
+                    reference.Id = CInt(value)
+                    field.SetValue(target, reference)
+                End If
+            End If
+        Next
+        Return True
     End Function
 #End Region
 
@@ -303,6 +334,46 @@ Public NotInheritable Class OdbcDatabase
             End If
         End If
         Return True
+    End Function
+    Public Function gu(ByVal id As Long) As DossierSummary
+        Dim summary As New DossierSummary()
+        FillFromRow("SELECT omschrijving FROM aanvraag WHERE id = ?", id, summary)
+        Return summary
+    End Function
+
+    Public Function gu(ByVal id As Long, ByVal clientId As Long, ByVal partnerId As Long, ByVal partyId As Long, ByVal caseId As Long) As LoanApplication
+        Dim loan As New LoanApplication()
+        FillFromRow("SELECT * FROM aanvraag WHERE id = ?", id, loan)
+        loan.eersteAanvrager = New PrimaryApplicant With {.Id = CInt(clientId)}
+        loan.aanvragersParticulier = New List(Of Applicant) From {New Applicant With {.Id = CInt(clientId)}}
+        If partnerId > 0 Then loan.aanvragersParticulier.Add(New Applicant With {.Id = CInt(partnerId)})
+        loan.correspondentieadres = New CorrespondenceAddress With {.Id = CInt(partyId)}
+        loan.bestaandePropositie = New ExistingProposal With {.Id = CInt(caseId)}
+        Return loan
+    End Function
+
+    Public Function iz(ByVal personId As Long) As PersonDetails
+        Dim details As New PersonDetails()
+        FillFromRow("SELECT geslacht, initialen, titel, voornaam, tussenvoegsel, achternaam, bsn AS SocialSecurityNumber, geboortedatum, burgerlijkestaat FROM persoon WHERE id = ?", personId, details)
+        Return details
+    End Function
+
+    Public Function jd(ByVal personId As Long) As Address
+        Dim note As New Address()
+        FillFromRow("SELECT straat, huisnummer, postcode, woonplaats FROM adres WHERE persoon_id = ?", personId, note)
+        Return note
+    End Function
+
+    Public Function jb(ByVal personId As Long) As NameKindPair
+        Dim link As New NameKindPair()
+        If Not FillFromRow("SELECT naam AS Name, soort AS type FROM link WHERE persoon_id = ?", personId, link) Then link = Nothing
+        Return link
+    End Function
+
+    Public Function jc(ByVal personId As Long) As FilePayload
+        Dim filePayload As New FilePayload()
+        If Not FillFromRow("SELECT naam, soort AS type FROM bestand WHERE persoon_id = ?", personId, filePayload) Then filePayload = Nothing
+        Return filePayload
     End Function
 #End Region
 End Class

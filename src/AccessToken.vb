@@ -1,0 +1,3 @@
+Public NotInheritable Class AccessToken
+    Public access_token As String
+End Class

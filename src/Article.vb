@@ -1,0 +1,3 @@
+Public NotInheritable Class Article
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class CasePayload
+    Public naam As String
+End Class

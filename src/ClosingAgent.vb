@@ -1,0 +1,3 @@
+Public NotInheritable Class ClosingAgent
+    Public Id As Integer
+End Class

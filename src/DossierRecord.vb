@@ -1,0 +1,5 @@
+Public NotInheritable Class DossierRecord
+    Public id As Long
+    Public omschrijving As String
+    Public aanmaakdatum As String
+End Class

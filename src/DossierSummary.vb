@@ -1,0 +1,3 @@
+Public NotInheritable Class DossierSummary
+    Public omschrijving As String
+End Class

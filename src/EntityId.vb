@@ -1,0 +1,3 @@
+Public NotInheritable Class EntityId
+    Public id As Long
+End Class

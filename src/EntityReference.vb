@@ -1,0 +1,3 @@
+Public NotInheritable Class EntityReference
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class FileOwner
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class Organisation
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class PagedResponse
+    Public _embedded As ValidationResult
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class PrimaryApplicant
+    Public Id As Integer
+End Class

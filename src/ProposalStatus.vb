@@ -1,0 +1,3 @@
+Public NotInheritable Class ProposalStatus
+    Public Id As Integer
+End Class

@@ -1,0 +1,3 @@
+Public NotInheritable Class PurchaseChannel
+    Public Id As Integer
+End Class
