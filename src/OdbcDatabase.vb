@@ -335,6 +335,7 @@ Public NotInheritable Class OdbcDatabase
         End If
         Return True
     End Function
+
     Public Function gu(ByVal id As Long) As DossierSummary
         Dim summary As New DossierSummary()
         FillFromRow("SELECT omschrijving FROM aanvraag WHERE id = ?", id, summary)
