@@ -85,6 +85,9 @@ Friend NotInheritable Class DossierExporter
         ' holding this run's text. An exception before that leaves no file at all.
         If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
 
+        ' Cleared so the file gets only this record's outcome.
+        result = String.Empty
+
         If AppSettingsAccess.AppSettings.SearchContractNr Then
 
             SearchCriteria = admin.LoadCustomerRecord(Id)
@@ -343,14 +346,14 @@ Friend NotInheritable Class DossierExporter
                 dossierId = CLng(_rawBsn.Substring(0, _rawBsn.Length - 2))
                 _clientIdentifier = _rawBsn.Substring(_rawBsn.Length - 1)
 
-                ' Switching credentials changes Name, Host and Port together. Port applies at
-                ' once, so the requests below go to ApiBaseUrl2 with the token already held in
-                ' auth. The new Name and Host take effect only at the next Authenticate. Nothing
-                ' in this class sets the first set back.
+                ' Switching credentials changes Name, Host and Port together, and the requests
+                ' below go to ApiBaseUrl2 with a token that it issued. ExportDossier does not set
+                ' the first set back; ExportAllDossiers restores it for the next record.
                 If _clientIdentifier = StringPool.GetString(-1662336241) Then
                     _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
                     _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
                     _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
+                    auth = Authenticate()
                 End If
 
                 Dim dossier As DossierRecord = FetchDossier(auth.access_token, CInt(dossierId))
@@ -436,10 +439,11 @@ Friend NotInheritable Class DossierExporter
     End Sub
 
     ''' <summary>
-    ''' Runs the export for every row FillDataSet loads for Id. Each record starts from zeroed ids
-    ''' and the initial Configure, writes its own result file and one outcome row through
-    ''' InsertRecord. Unlike ExportDossier, it does not mark the dossier, create a contact, add a
-    ''' missing partner to an existing dossier, or post a workflow entry on the search path.
+    ''' Runs the export for every row FillDataSet loads for Id. Each record starts from zeroed ids,
+    ''' the initial Configure and the first credential set, writes its own result file and one
+    ''' outcome row through InsertRecord. Unlike ExportDossier, it does not mark the dossier, create
+    ''' a contact, add a missing partner to an existing dossier, or post a workflow entry on the
+    ''' search path.
     ''' </summary>
     Public Sub ExportAllDossiers(Id As Long)
 
@@ -455,6 +459,7 @@ Friend NotInheritable Class DossierExporter
         Dim counter, recordId As Long
         Dim _rcResult, _rcComment As String
         Dim percent As Decimal
+        Dim firstSet As New ConnectionSettings With {.Name = _generalSettings.Name, .Host = _generalSettings.Host, .Port = _generalSettings.Port}
 
         For counter = 1 To iterDBB
 
@@ -486,9 +491,16 @@ Friend NotInheritable Class DossierExporter
             result = String.Empty
 
             ' Restores the initial settings for each record, because an earlier record may have
-            ' left Configure with another value. auth is not renewed here, so the lookups use the
-            ' token from the previous record's last Authenticate.
+            ' left Configure with another value or switched to the second credential set. auth is
+            ' renewed only after such a switch, so otherwise the lookups use the token from the
+            ' previous record's last Authenticate.
             _generalSettings.Configure(StringPool.GetString(-1662333724), StringPool.GetString(-1662333748), StringPool.GetString(-1662333757), StringPool.GetString(-1662333733))
+            If _generalSettings.Name <> firstSet.Name OrElse _generalSettings.Host <> firstSet.Host OrElse _generalSettings.Port <> firstSet.Port Then
+                _generalSettings.Name = firstSet.Name
+                _generalSettings.Host = firstSet.Host
+                _generalSettings.Port = firstSet.Port
+                auth = Authenticate()
+            End If
 
             path = GetParentDirectory(AppDomain.CurrentDomain.BaseDirectory) & StringPool.GetString(-1662333658) & recordId.ToString & StringPool.GetString(-1662333640)
 
@@ -603,11 +615,17 @@ Friend NotInheritable Class DossierExporter
                                 Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
                                 Dim loan As LoanApplication = admin.gu(recordId, clientId, partnerId, partyId, caseId)
-                                CreateDossierItem(auth.access_token, CInt(dossierId), loan)
+                                Dim itemId As Long = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
-                                result &= StringPool.GetString(-1662336392)
-                                _rcResult = StringPool.GetString(-1662336775)
-                                _rcComment = StringPool.GetString(-1662336818)
+                                If itemId > 0 Then
+                                    result &= StringPool.GetString(-1662336392)
+                                    _rcResult = StringPool.GetString(-1662336775)
+                                    _rcComment = StringPool.GetString(-1662336818)
+                                Else
+                                    result &= StringPool.GetString(-1662336431)
+                                    _rcResult = StringPool.GetString(-1662336901)
+                                    _rcComment = StringPool.GetString(-1662336727)
+                                End If
 
                             Else
                                 result &= StringPool.GetString(-1662336431)
@@ -647,6 +665,7 @@ Friend NotInheritable Class DossierExporter
                         _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
                         _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
                         _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
+                        auth = Authenticate()
                     End If
 
                     Dim dossier As DossierRecord = FetchDossier(auth.access_token, CInt(dossierId))
@@ -685,9 +704,13 @@ Friend NotInheritable Class DossierExporter
                             Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
                             Dim loan As LoanApplication = admin.gu(recordId, clientId, partnerId, partyId, caseId)
-                            CreateDossierItem(auth.access_token, CInt(dossierId), loan)
+                            Dim itemId As Long = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
-                            result &= StringPool.GetString(-1662336392)
+                            If itemId > 0 Then
+                                result &= StringPool.GetString(-1662336392)
+                            Else
+                                result &= StringPool.GetString(-1662336431)
+                            End If
 
                         Else
                             result &= StringPool.GetString(-1662336577)

@@ -58,9 +58,9 @@ Public NotInheritable Class OdbcDatabase
             If reader.HasRows Then
                 If Not IsDBNull(reader.GetValue(0)) Then
                     value = CStr(reader.GetValue(0))
-                    reader.Close()
                 End If
             End If
+            reader.Close()
         End If
         Return value
     End Function
@@ -206,6 +206,7 @@ Public NotInheritable Class OdbcDatabase
             If reader.HasRows Then
                 If Not IsDBNull(reader.GetValue(0)) Then value = CStr(reader.GetValue(0))
             End If
+            reader.Close()
         End If
         Return value
     End Function
@@ -254,6 +255,7 @@ Public NotInheritable Class OdbcDatabase
         Dim value As Object = Nothing
         If IsDBNull(key) Then key = StringPool.GetString(-1662325728)
         Try
+            OpenConnection()
             sql = StringPool.GetString(-1662325704) & tableName.ToLower() & StringPool.GetString(-1662325687) & key & StringPool.GetString(-1662325586)
             Dim reader As OdbcDataReader
             Dim command As New OdbcCommand(sql, Connection)
@@ -319,6 +321,7 @@ Public NotInheritable Class OdbcDatabase
                 reader = command.ExecuteReader()
                 If reader.HasRows Then
                     If Not IsDBNull(reader.GetValue(0)) AndAlso reader.GetValue(0).ToString().Length > 0 Then
+                        reader.Close()
                         AddLogEntry(id, StringPool.GetString(-1662328312) & value)
                         save = False
                     End If
@@ -332,8 +335,10 @@ Public NotInheritable Class OdbcDatabase
                 command.Parameters.AddWithValue(StringPool.GetString(-1662328008), value)
                 command.ExecuteNonQuery()
             End If
+        Else
+            save = False
         End If
-        Return True
+        Return save
     End Function
 
     Public Function gu(ByVal id As Long) As DossierSummary
