@@ -122,7 +122,7 @@ Friend NotInheritable Class DossierExporter
 
                             auth = Authenticate()
 
-                            Dim summary As DossierSummary = admin.gu(Id)
+                            Dim summary As DossierSummary = admin.LoadDossierSummary(Id)
 
                             dossierId = CreateRecord(auth.access_token, summary)
 
@@ -130,7 +130,7 @@ Friend NotInheritable Class DossierExporter
 
                                 Delay(1)
 
-                                details = admin.iz(SearchCriteria._primaryNumber)
+                                details = admin.LoadPersonDetails(SearchCriteria._primaryNumber)
                                 ' The person is posted to the same path that FetchClientPage
                                 ' reads, with a role query parameter. The primary person and the
                                 ' partner use different pooled role values.
@@ -138,7 +138,7 @@ Friend NotInheritable Class DossierExporter
 
                                 If clientId > 0 Then
 
-                                    Dim note As Address = admin.jd(SearchCriteria._primaryNumber)
+                                    Dim note As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
                                     ' partyId comes from the per-person sub-collection that
                                     ' FetchPersonDetail reads and PostRelation also writes to. The
                                     ' dossier item created later needs it.
@@ -164,10 +164,10 @@ Friend NotInheritable Class DossierExporter
                                         ' and their returned ids are not checked.
                                         If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, clientId, answer)
 
-                                        Dim link As NameKindPair = admin.jb(SearchCriteria._primaryNumber)
+                                        Dim link As NameKindPair = admin.LoadLink(SearchCriteria._primaryNumber)
                                         If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, clientId, link)
 
-                                        Dim filePayload As FilePayload = admin.jc(SearchCriteria._primaryNumber)
+                                        Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._primaryNumber)
                                         If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, clientId, filePayload)
 
                                         ' Here a partner is added when _secondaryCode is set. The
@@ -176,7 +176,7 @@ Friend NotInheritable Class DossierExporter
 
                                             Delay(1)
 
-                                            details = admin.iz(SearchCriteria._secondaryNumber)
+                                            details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
                                             partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                             If partnerId > 0 Then
@@ -184,10 +184,10 @@ Friend NotInheritable Class DossierExporter
                                                 answer = admin.LoadPersonName(SearchCriteria._secondaryNumber)
                                                 If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, answer)
 
-                                                link = admin.jb(SearchCriteria._secondaryNumber)
+                                                link = admin.LoadLink(SearchCriteria._secondaryNumber)
                                                 If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, link)
 
-                                                filePayload = admin.jc(SearchCriteria._secondaryNumber)
+                                                filePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
                                                 If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, filePayload)
 
                                             End If
@@ -249,7 +249,7 @@ Friend NotInheritable Class DossierExporter
                                 relation.type = StringPool.GetString(-1662333529)
                                 PostRelation(auth.access_token, dossierId, clientId, relation)
 
-                                details = admin.iz(SearchCriteria._secondaryNumber)
+                                details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
                                 partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                 If partnerId > 0 Then
@@ -257,10 +257,10 @@ Friend NotInheritable Class DossierExporter
                                     Dim partnerAnswer As AnswerPayload = admin.LoadPersonName(SearchCriteria._secondaryNumber)
                                     If partnerAnswer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, partnerAnswer)
 
-                                    Dim partnerLink As NameKindPair = admin.jb(SearchCriteria._secondaryNumber)
+                                    Dim partnerLink As NameKindPair = admin.LoadLink(SearchCriteria._secondaryNumber)
                                     If partnerLink IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, partnerLink)
 
-                                    Dim partnerFile As FilePayload = admin.jc(SearchCriteria._secondaryNumber)
+                                    Dim partnerFile As FilePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
                                     If partnerFile IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, partnerFile)
 
                                 End If
@@ -294,7 +294,7 @@ Friend NotInheritable Class DossierExporter
                             ' item payload. A failed CreateCase passes 0 along unchanged.
                             Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
-                            Dim loan As LoanApplication = admin.gu(Id, clientId, partnerId, partyId, caseId)
+                            Dim loan As LoanApplication = admin.LoadLoanApplication(Id, clientId, partnerId, partyId, caseId)
                             Dim itemId As Long = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
                             ' Only a positive item id counts as success. After that, the workflow
@@ -397,7 +397,7 @@ Friend NotInheritable Class DossierExporter
                         Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
                         Dim itemId As Long
-                        Dim loan As LoanApplication = admin.gu(Id, clientId, partnerId, partyId, caseId)
+                        Dim loan As LoanApplication = admin.LoadLoanApplication(Id, clientId, partnerId, partyId, caseId)
                         itemId = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
                         If itemId > 0 Then
@@ -526,18 +526,18 @@ Friend NotInheritable Class DossierExporter
 
                                 auth = Authenticate()
 
-                                Dim summary As DossierSummary = admin.gu(recordId)
+                                Dim summary As DossierSummary = admin.LoadDossierSummary(recordId)
 
                                 dossierId = CreateRecord(auth.access_token, summary)
 
                                 If dossierId > 0 Then
 
-                                    details = admin.iz(SearchCriteria._primaryNumber)
+                                    details = admin.LoadPersonDetails(SearchCriteria._primaryNumber)
                                     clientId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
 
                                     If clientId > 0 Then
 
-                                        Dim note As Address = admin.jd(SearchCriteria._primaryNumber)
+                                        Dim note As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
                                         partyId = PostNote(auth.access_token, dossierId, clientId, note)
 
                                         If partyId > 0 Then
@@ -545,15 +545,15 @@ Friend NotInheritable Class DossierExporter
                                             Dim answer As AnswerPayload = admin.LoadPersonName(SearchCriteria._primaryNumber)
                                             If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, clientId, answer)
 
-                                            Dim link As NameKindPair = admin.jb(SearchCriteria._primaryNumber)
+                                            Dim link As NameKindPair = admin.LoadLink(SearchCriteria._primaryNumber)
                                             If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, clientId, link)
 
-                                            Dim filePayload As FilePayload = admin.jc(SearchCriteria._primaryNumber)
+                                            Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._primaryNumber)
                                             If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, clientId, filePayload)
 
                                             If SearchCriteria._secondaryCode.Length > 0 Then
 
-                                                details = admin.iz(SearchCriteria._secondaryNumber)
+                                                details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
                                                 partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                                 If partnerId > 0 Then
@@ -561,10 +561,10 @@ Friend NotInheritable Class DossierExporter
                                                     answer = admin.LoadPersonName(SearchCriteria._secondaryNumber)
                                                     If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, answer)
 
-                                                    link = admin.jb(SearchCriteria._secondaryNumber)
+                                                    link = admin.LoadLink(SearchCriteria._secondaryNumber)
                                                     If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, link)
 
-                                                    filePayload = admin.jc(SearchCriteria._secondaryNumber)
+                                                    filePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
                                                     If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, filePayload)
 
                                                 End If
@@ -614,7 +614,7 @@ Friend NotInheritable Class DossierExporter
                                 casePayload.naam = StringPool.GetString(-1662336496)
                                 Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
-                                Dim loan As LoanApplication = admin.gu(recordId, clientId, partnerId, partyId, caseId)
+                                Dim loan As LoanApplication = admin.LoadLoanApplication(recordId, clientId, partnerId, partyId, caseId)
                                 Dim itemId As Long = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
                                 If itemId > 0 Then
@@ -703,7 +703,7 @@ Friend NotInheritable Class DossierExporter
                             casePayload.naam = StringPool.GetString(-1662336496)
                             Dim caseId As Long = CreateCase(auth.access_token, CInt(dossierId), casePayload)
 
-                            Dim loan As LoanApplication = admin.gu(recordId, clientId, partnerId, partyId, caseId)
+                            Dim loan As LoanApplication = admin.LoadLoanApplication(recordId, clientId, partnerId, partyId, caseId)
                             Dim itemId As Long = CreateDossierItem(auth.access_token, CInt(dossierId), loan)
 
                             If itemId > 0 Then

@@ -341,13 +341,13 @@ Public NotInheritable Class OdbcDatabase
         Return save
     End Function
 
-    Public Function gu(ByVal id As Long) As DossierSummary
+    Public Function LoadDossierSummary(ByVal id As Long) As DossierSummary
         Dim summary As New DossierSummary()
         FillFromRow("SELECT omschrijving FROM aanvraag WHERE id = ?", id, summary)
         Return summary
     End Function
 
-    Public Function gu(ByVal id As Long, ByVal clientId As Long, ByVal partnerId As Long, ByVal partyId As Long, ByVal caseId As Long) As LoanApplication
+    Public Function LoadLoanApplication(ByVal id As Long, ByVal clientId As Long, ByVal partnerId As Long, ByVal partyId As Long, ByVal caseId As Long) As LoanApplication
         Dim loan As New LoanApplication()
         FillFromRow("SELECT * FROM aanvraag WHERE id = ?", id, loan)
         loan.eersteAanvrager = New PrimaryApplicant With {.Id = CInt(clientId)}
@@ -358,25 +358,25 @@ Public NotInheritable Class OdbcDatabase
         Return loan
     End Function
 
-    Public Function iz(ByVal personId As Long) As PersonDetails
+    Public Function LoadPersonDetails(ByVal personId As Long) As PersonDetails
         Dim details As New PersonDetails()
         FillFromRow("SELECT geslacht, initialen, titel, voornaam, tussenvoegsel, achternaam, bsn AS SocialSecurityNumber, geboortedatum, burgerlijkestaat FROM persoon WHERE id = ?", personId, details)
         Return details
     End Function
 
-    Public Function jd(ByVal personId As Long) As Address
-        Dim note As New Address()
-        FillFromRow("SELECT straat, huisnummer, postcode, woonplaats FROM adres WHERE persoon_id = ?", personId, note)
-        Return note
+    Public Function LoadAddress(ByVal personId As Long) As Address
+        Dim address As New Address()
+        FillFromRow("SELECT straat, huisnummer, postcode, woonplaats FROM adres WHERE persoon_id = ?", personId, address)
+        Return address
     End Function
 
-    Public Function jb(ByVal personId As Long) As NameKindPair
+    Public Function LoadLink(ByVal personId As Long) As NameKindPair
         Dim link As New NameKindPair()
         If Not FillFromRow("SELECT naam AS Name, soort AS type FROM link WHERE persoon_id = ?", personId, link) Then link = Nothing
         Return link
     End Function
 
-    Public Function jc(ByVal personId As Long) As FilePayload
+    Public Function LoadFile(ByVal personId As Long) As FilePayload
         Dim filePayload As New FilePayload()
         If Not FillFromRow("SELECT naam, soort AS type FROM bestand WHERE persoon_id = ?", personId, filePayload) Then filePayload = Nothing
         Return filePayload

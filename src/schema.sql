@@ -1,4 +1,5 @@
--- The tables that OdbcDatabase's members gu, iz, jd, jb and jc read.
+-- The tables that OdbcDatabase reads in LoadDossierSummary, LoadLoanApplication,
+-- LoadPersonDetails, LoadAddress, LoadLink and LoadFile.
 CREATE TABLE aanvraag (
     id INTEGER PRIMARY KEY,
     omschrijving VARCHAR(255),

@@ -37,9 +37,9 @@ Public Class OdbcDatabaseTests
 
     <Fact>
     Public Sub DossierSummaryAndLoanApplicationComeFromTheApplicationRow()
-        Assert.Equal("Lening Jansen", database.gu(5).omschrijving)
+        Assert.Equal("Lening Jansen", database.LoadDossierSummary(5).omschrijving)
 
-        Dim loan As LoanApplication = database.gu(5, 21, 0, 31, 41)
+        Dim loan As LoanApplication = database.LoadLoanApplication(5, 21, 0, 31, 41)
         Assert.Equal("Lening Jansen", loan.omschrijving)
         Assert.Equal(3, loan.status.Id)
         Assert.Equal(12500.5D, loan.leenbedrag)
@@ -51,27 +51,27 @@ Public Class OdbcDatabaseTests
         Assert.Equal(31, loan.correspondentieadres.Id)
         Assert.Equal(41, loan.bestaandePropositie.Id)
 
-        Assert.Equal({21, 22}, database.gu(5, 21, 22, 31, 41).aanvragersParticulier.Select(Function(a) a.Id))
+        Assert.Equal({21, 22}, database.LoadLoanApplication(5, 21, 22, 31, 41).aanvragersParticulier.Select(Function(a) a.Id))
     End Sub
 
     <Fact>
     Public Sub PersonAndAddressAreMapped()
-        Dim person As PersonDetails = database.iz(11)
+        Dim person As PersonDetails = database.LoadPersonDetails(11)
         Assert.Equal({"M", "J.", "ir.", "Jan", "van", "Dijk", "123456782", "1970-05-01", "gehuwd"},
                      {person.geslacht, person.initialen, person.titel, person.voornaam, person.tussenvoegsel, person.achternaam, person.SocialSecurityNumber, person.geboortedatum, person.burgerlijkestaat})
 
-        Dim address As Address = database.jd(11)
+        Dim address As Address = database.LoadAddress(11)
         Assert.Equal({"Dorpsstraat", "12a", "1234 AB", "Utrecht"}, {address.straat, address.huisnummer, address.postcode, address.woonplaats})
     End Sub
 
     <Fact>
     Public Sub LinkAndFileAreMappedAndNothingWithoutARow()
-        Dim link As NameKindPair = database.jb(11)
+        Dim link As NameKindPair = database.LoadLink(11)
         Assert.Equal({"https://example.org/id", "website"}, {link.Name, link.type})
-        Dim filePayload As FilePayload = database.jc(11)
+        Dim filePayload As FilePayload = database.LoadFile(11)
         Assert.Equal({"paspoort.pdf", "identiteit"}, {filePayload.naam, filePayload.type})
 
-        Assert.Null(database.jb(12))
-        Assert.Null(database.jc(12))
+        Assert.Null(database.LoadLink(12))
+        Assert.Null(database.LoadFile(12))
     End Sub
 End Class
