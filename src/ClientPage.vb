@@ -1,7 +1,7 @@
 Public NotInheritable Class ClientPage
     Public _embedded As PrivateApplicantGroup
 
-    Public Function eh() As List(Of ClientEntry)
+    Public Function GetClients() As List(Of ClientEntry)
         Return _embedded.particulier
     End Function
 End Class

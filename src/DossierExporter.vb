@@ -212,7 +212,7 @@ Friend NotInheritable Class DossierExporter
                             ' pooled format, so they count as equal exactly when their formatted
                             ' text is. A later matching entry overwrites an earlier one. And does
                             ' not short-circuit, so every comparison runs for every entry.
-                            For Each client As ClientEntry In clients.eh()
+                            For Each client As ClientEntry In clients.GetClients()
 
                                 'Check if party already exists
                                 If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
@@ -224,7 +224,7 @@ Friend NotInheritable Class DossierExporter
                                     ' Assumes the person detail holds at least one entry, since an
                                     ' empty list throws here. The first entry's id becomes
                                     ' partyId, and the item cannot be created without it.
-                                    partyId = personDetail.ek()(0).id
+                                    partyId = personDetail.GetAddresses()(0).id
 
                                 End If
 
@@ -369,7 +369,7 @@ Friend NotInheritable Class DossierExporter
                     'start searching for proceeding person
                     Dim clients As ClientPage = FetchClientPage(auth.access_token, CInt(dossierId))
 
-                    For Each client As ClientEntry In clients.eh()
+                    For Each client As ClientEntry In clients.GetClients()
 
                         If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
 
@@ -377,7 +377,7 @@ Friend NotInheritable Class DossierExporter
 
                             Dim personDetail As PersonDetail = FetchPersonDetail(auth.access_token, dossierId, clientId)
 
-                            partyId = personDetail.ek()(0).id
+                            partyId = personDetail.GetAddresses()(0).id
 
                         End If
 
@@ -583,7 +583,7 @@ Friend NotInheritable Class DossierExporter
 
                                 Dim clients As ClientPage = FetchClientPage(auth.access_token, CInt(dossierId))
 
-                                For Each client As ClientEntry In clients.eh()
+                                For Each client As ClientEntry In clients.GetClients()
 
                                     If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
 
@@ -591,7 +591,7 @@ Friend NotInheritable Class DossierExporter
 
                                         Dim personDetail As PersonDetail = FetchPersonDetail(auth.access_token, dossierId, clientId)
 
-                                        partyId = personDetail.ek()(0).id
+                                        partyId = personDetail.GetAddresses()(0).id
 
                                     End If
 
@@ -678,7 +678,7 @@ Friend NotInheritable Class DossierExporter
 
                         Dim clients As ClientPage = FetchClientPage(auth.access_token, CInt(dossierId))
 
-                        For Each client As ClientEntry In clients.eh()
+                        For Each client As ClientEntry In clients.GetClients()
 
                             If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
 
@@ -686,7 +686,7 @@ Friend NotInheritable Class DossierExporter
 
                                 Dim personDetail As PersonDetail = FetchPersonDetail(auth.access_token, dossierId, clientId)
 
-                                partyId = personDetail.ek()(0).id
+                                partyId = personDetail.GetAddresses()(0).id
 
                             End If
 
@@ -1365,7 +1365,7 @@ Friend NotInheritable Class DossierExporter
         Console.WriteLine(StringPool.GetString(-1662330794))
         Console.WriteLine(StringPool.GetString(-1662330860))
 
-        For Each dossier As DossierRecord In dossiers.dm()
+        For Each dossier As DossierRecord In dossiers.GetDossiers()
             Console.WriteLine(StringPool.GetString(-1662330702) & dossier.id.ToString & StringPool.GetString(-1662330743) & dossier.omschrijving & StringPool.GetString(-1662330736) & dossier.aanmaakdatum)
         Next
 

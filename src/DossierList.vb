@@ -1,7 +1,7 @@
 Public NotInheritable Class DossierList
     Public _embedded As CustomerFileList
 
-    Public Function dm() As List(Of DossierRecord)
+    Public Function GetDossiers() As List(Of DossierRecord)
         Return _embedded.klantdossiers
     End Function
 End Class

@@ -1,7 +1,7 @@
 Public NotInheritable Class PersonDetail
     Public _embedded As AddressList
 
-    Public Function ek() As List(Of EntityId)
+    Public Function GetAddresses() As List(Of EntityId)
         Return _embedded.adressen
     End Function
 End Class

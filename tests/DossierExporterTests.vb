@@ -64,13 +64,13 @@ Public Class DossierExporterTests
         Dim exporter As DossierExporter
         Dim responder As HttpListener = Respond(200, "{""_embedded"":{""particulier"":[{""id"":21,""achternaam"":""Dijk"",""geboortedatum"":""1970-05-01T00:00:00""}]}}")
         exporter = New DossierExporter(responder.Prefixes.First(), "u", "p")
-        Dim client As ClientEntry = exporter.FetchClientPage("t", 1).eh().Single()
+        Dim client As ClientEntry = exporter.FetchClientPage("t", 1).GetClients().Single()
         Assert.Equal({"21", "Dijk", "1970-05-01"}, {client.id.ToString(), client.achternaam, client.geboortedatum.ToString("yyyy-MM-dd")})
         responder.Stop()
 
         responder = Respond(200, "{""_embedded"":{""adressen"":[{""id"":31},{""id"":32}]}}")
         exporter = New DossierExporter(responder.Prefixes.First(), "u", "p")
-        Assert.Equal({31L, 32L}, exporter.FetchPersonDetail("t", 1, 21).ek().Select(Function(e) e.id))
+        Assert.Equal({31L, 32L}, exporter.FetchPersonDetail("t", 1, 21).GetAddresses().Select(Function(e) e.id))
         responder.Stop()
     End Sub
 
