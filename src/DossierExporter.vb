@@ -88,7 +88,7 @@ Friend NotInheritable Class DossierExporter
         ' Cleared so the file gets only this record's outcome.
         result = String.Empty
 
-        If AppSettingsAccess.AppSettings.SearchContractNr Then
+        If My.Settings.SearchContractNr Then
 
             SearchCriteria = admin.LoadCustomerRecord(Id)
 
@@ -304,7 +304,7 @@ Friend NotInheritable Class DossierExporter
                                 result &= StringPool.GetString(-1662336392)
                                 ' This branch has no database fallback for the workflow id, unlike
                                 ' the _note branch.
-                                If AppSettingsAccess.AppSettings.WorkflowId > 0 Then PostCaseEntry(auth.access_token, CInt(dossierId), itemId, AppSettingsAccess.AppSettings.WorkflowId)
+                                If My.Settings.WorkflowId > 0 Then PostCaseEntry(auth.access_token, CInt(dossierId), itemId, My.Settings.WorkflowId)
                                 admin.SaveOrDeleteField(Id, itemId.ToString)
                             Else
                                 result &= StringPool.GetString(-1662336431)
@@ -350,9 +350,9 @@ Friend NotInheritable Class DossierExporter
                 ' below go to ApiBaseUrl2 with a token that it issued. ExportDossier does not set
                 ' the first set back; ExportAllDossiers restores it for the next record.
                 If _clientIdentifier = StringPool.GetString(-1662336241) Then
-                    _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
-                    _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
-                    _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
+                    _generalSettings.Name = My.Settings.Username2
+                    _generalSettings.Host = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
+                    _generalSettings.Port = My.Settings.ApiBaseUrl2
                     auth = Authenticate()
                 End If
 
@@ -404,8 +404,8 @@ Friend NotInheritable Class DossierExporter
 
                             result &= StringPool.GetString(-1662336392)
 
-                            If AppSettingsAccess.AppSettings.WorkflowId > 0 Then
-                                PostCaseEntry(auth.access_token, CInt(dossierId), itemId, AppSettingsAccess.AppSettings.WorkflowId)
+                            If My.Settings.WorkflowId > 0 Then
+                                PostCaseEntry(auth.access_token, CInt(dossierId), itemId, My.Settings.WorkflowId)
                             Else
                                 ' When the setting is 0 or less, a workflow id stored in the
                                 ' database is used instead. AndAlso skips CInt when the lookup
@@ -506,7 +506,7 @@ Friend NotInheritable Class DossierExporter
 
             If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
 
-            If AppSettingsAccess.AppSettings.SearchContractNr Then
+            If My.Settings.SearchContractNr Then
 
                 SearchCriteria = admin.LoadCustomerRecord(recordId)
 
@@ -662,9 +662,9 @@ Friend NotInheritable Class DossierExporter
                     _clientIdentifier = _rawBsn.Substring(_rawBsn.Length - 1)
 
                     If _clientIdentifier = StringPool.GetString(-1662336241) Then
-                        _generalSettings.Name = AppSettingsAccess.AppSettings.Username2
-                        _generalSettings.Host = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password2)
-                        _generalSettings.Port = AppSettingsAccess.AppSettings.ApiBaseUrl2
+                        _generalSettings.Name = My.Settings.Username2
+                        _generalSettings.Host = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
+                        _generalSettings.Port = My.Settings.ApiBaseUrl2
                         auth = Authenticate()
                     End If
 

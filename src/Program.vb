@@ -1,8 +1,8 @@
 Module Program
     <STAThread>
     Sub Main(ByVal args As String())
-        Dim password As String = IniSettings.ShiftCharacterCodes(AppSettingsAccess.AppSettings.Password)
-        Dim exporter As New DossierExporter(AppSettingsAccess.AppSettings.ApiBaseUrl, AppSettingsAccess.AppSettings.Username, password)
+        Dim password As String = IniSettings.ShiftCharacterCodes(My.Settings.Password)
+        Dim exporter As New DossierExporter(My.Settings.ApiBaseUrl, My.Settings.Username, password)
 
         If args.Length = 0 Then
             exporter.Run()
