@@ -1,11 +1,11 @@
 Public NotInheritable Class ConnectionSettings
-    Public Name As String
-    Public Host As String
+    Public ApiUser As String
+    Public ApiPassword As String
     Public Server As String
     Public Database As String
     Public User As String
     Public Password As String
-    Public Port As String
+    Public ApiBaseUrl As String
 
 #Region "Constructor"
     Public Sub New()

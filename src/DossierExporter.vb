@@ -8,8 +8,8 @@ Imports RestSharp.Authenticators
 
 ''' <summary>
 ''' Exports local client records into dossiers on the REST service. Every request builds its own
-''' RestClient on _generalSettings.Port, so changing Port, Name or Host redirects every later call
-''' on this instance. Outcome text for the current record collects in result and is written to that
+''' RestClient on _generalSettings.ApiBaseUrl, so changing ApiBaseUrl, ApiUser or ApiPassword
+''' redirects every later call on this instance. Outcome text for the current record collects in result and is written to that
 ''' record's file at the end.
 ''' </summary>
 Friend NotInheritable Class DossierExporter
@@ -27,7 +27,7 @@ Friend NotInheritable Class DossierExporter
     ''' </summary>
     Dim result As String
     ''' <summary>
-    ''' Port holds the API base URL, and Name and Host the Basic-auth user name and password.
+    ''' ApiBaseUrl is the service, and ApiUser and ApiPassword are its Basic-auth credentials.
     ''' Database, Server, User and Password are sent as form fields by Authenticate.
     ''' </summary>
     Dim _generalSettings As ConnectionSettings
@@ -48,11 +48,10 @@ Friend NotInheritable Class DossierExporter
 
         _generalSettings = New ConnectionSettings
 
-        ' The arguments are stored under these names: username in Name, password in Host and the
-        ' endpoint in Port. Authenticate and every request method read them back from here.
-        _generalSettings.Name = username
-        _generalSettings.Host = password
-        _generalSettings.Port = APIEndpoint
+        ' Authenticate and every request method read the arguments back from here.
+        _generalSettings.ApiUser = username
+        _generalSettings.ApiPassword = password
+        _generalSettings.ApiBaseUrl = APIEndpoint
 
         ' Sets the defaults that Authenticate sends. The export methods later call Configure with
         ' a different first argument and re-authenticate, so the token in use reflects the most
@@ -346,13 +345,13 @@ Friend NotInheritable Class DossierExporter
                 dossierId = CLng(_rawBsn.Substring(0, _rawBsn.Length - 2))
                 _clientIdentifier = _rawBsn.Substring(_rawBsn.Length - 1)
 
-                ' Switching credentials changes Name, Host and Port together, and the requests
-                ' below go to ApiBaseUrl2 with a token that it issued. ExportDossier does not set
+                ' Switching credentials changes ApiUser, ApiPassword and ApiBaseUrl together, and the
+                ' requests below go to ApiBaseUrl2 with a token that it issued. ExportDossier does not set
                 ' the first set back; ExportAllDossiers restores it for the next record.
                 If _clientIdentifier = StringPool.GetString(-1662336241) Then
-                    _generalSettings.Name = My.Settings.Username2
-                    _generalSettings.Host = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
-                    _generalSettings.Port = My.Settings.ApiBaseUrl2
+                    _generalSettings.ApiUser = My.Settings.Username2
+                    _generalSettings.ApiPassword = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
+                    _generalSettings.ApiBaseUrl = My.Settings.ApiBaseUrl2
                     auth = Authenticate()
                 End If
 
@@ -459,7 +458,7 @@ Friend NotInheritable Class DossierExporter
         Dim counter, recordId As Long
         Dim _rcResult, _rcComment As String
         Dim percent As Decimal
-        Dim firstSet As New ConnectionSettings With {.Name = _generalSettings.Name, .Host = _generalSettings.Host, .Port = _generalSettings.Port}
+        Dim firstSet As New ConnectionSettings With {.ApiUser = _generalSettings.ApiUser, .ApiPassword = _generalSettings.ApiPassword, .ApiBaseUrl = _generalSettings.ApiBaseUrl}
 
         For counter = 1 To iterDBB
 
@@ -495,10 +494,10 @@ Friend NotInheritable Class DossierExporter
             ' renewed only after such a switch, so otherwise the lookups use the token from the
             ' previous record's last Authenticate.
             _generalSettings.Configure(StringPool.GetString(-1662333724), StringPool.GetString(-1662333748), StringPool.GetString(-1662333757), StringPool.GetString(-1662333733))
-            If _generalSettings.Name <> firstSet.Name OrElse _generalSettings.Host <> firstSet.Host OrElse _generalSettings.Port <> firstSet.Port Then
-                _generalSettings.Name = firstSet.Name
-                _generalSettings.Host = firstSet.Host
-                _generalSettings.Port = firstSet.Port
+            If _generalSettings.ApiUser <> firstSet.ApiUser OrElse _generalSettings.ApiPassword <> firstSet.ApiPassword OrElse _generalSettings.ApiBaseUrl <> firstSet.ApiBaseUrl Then
+                _generalSettings.ApiUser = firstSet.ApiUser
+                _generalSettings.ApiPassword = firstSet.ApiPassword
+                _generalSettings.ApiBaseUrl = firstSet.ApiBaseUrl
                 auth = Authenticate()
             End If
 
@@ -662,9 +661,9 @@ Friend NotInheritable Class DossierExporter
                     _clientIdentifier = _rawBsn.Substring(_rawBsn.Length - 1)
 
                     If _clientIdentifier = StringPool.GetString(-1662336241) Then
-                        _generalSettings.Name = My.Settings.Username2
-                        _generalSettings.Host = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
-                        _generalSettings.Port = My.Settings.ApiBaseUrl2
+                        _generalSettings.ApiUser = My.Settings.Username2
+                        _generalSettings.ApiPassword = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
+                        _generalSettings.ApiBaseUrl = My.Settings.ApiBaseUrl2
                         auth = Authenticate()
                     End If
 
@@ -747,7 +746,7 @@ Friend NotInheritable Class DossierExporter
     ''' </summary>
     Public Function FetchDossierList(token As String) As DossierList
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335453), Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -758,7 +757,7 @@ Friend NotInheritable Class DossierExporter
 
     Public Function FetchDossier(token As String, dossierId As Integer) As DossierRecord
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString, Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -772,7 +771,7 @@ Friend NotInheritable Class DossierExporter
     ''' </summary>
     Public Function FetchClientPage(token As String, dossierId As Integer) As ClientPage
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335373), Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -783,7 +782,7 @@ Friend NotInheritable Class DossierExporter
 
     Public Function FetchDossierByQuery(token As String, query As String) As DossierList
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472), Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -806,7 +805,7 @@ Friend NotInheritable Class DossierExporter
 
     Public Function FetchDossierByBirthDate(token As String, lastname As String, dob As Date) As DossierList
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472), Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -823,7 +822,7 @@ Friend NotInheritable Class DossierExporter
     ''' </summary>
     Public Function FetchPersonDetail(token As String, dossierId As Long, clientId As Long) As PersonDetail
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335107), Method.GET)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -841,7 +840,7 @@ Friend NotInheritable Class DossierExporter
     Public Function CreateRecord(token As String, summary As DossierSummary) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335453), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -880,7 +879,7 @@ Friend NotInheritable Class DossierExporter
     Public Function UploadDocument(token As String, dossierId As Long, details As PersonDetails, role As String) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335373), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -917,7 +916,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostAnswer(token As String, dossierId As Long, clientId As Long, answer As AnswerPayload) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335897), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -953,7 +952,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostDocumentLink(token As String, dossierId As Long, clientId As Long, link As NameKindPair) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335813), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -989,7 +988,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostFile(token As String, dossierId As Long, clientId As Long, filePayload As FilePayload) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335751), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -1028,7 +1027,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostNote(token As String, dossierId As Long, clientId As Long, note As Address) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335107), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -1064,7 +1063,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostRelation(token As String, dossierId As Long, clientId As Long, relation As RelationPayload) As Long
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335207) & clientId.ToString & StringPool.GetString(-1662335107), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -1100,7 +1099,7 @@ Friend NotInheritable Class DossierExporter
     Public Function CreateDossierItem(token As String, dossierId As Integer, loan As LoanApplication) As Integer
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335660), Method.POST)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -1138,7 +1137,7 @@ Friend NotInheritable Class DossierExporter
     Public Function CreateCase(token As String, dossierId As Integer, casePayload As CasePayload) As Integer
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335597), Method.POST)
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
         request.AddHeader(StringPool.GetString(-1662335155), StringPool.GetString(-1662335069))
@@ -1178,7 +1177,7 @@ Friend NotInheritable Class DossierExporter
     Public Function PostCaseEntry(token As String, dossierId As Integer, itemId As Long, workflowId As Long) As Integer
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim payload As New EmptyPayload
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662335533) & itemId.ToString & StringPool.GetString(-1662330316), Method.POST)
         Dim settings As New JsonSerializerSettings
@@ -1220,7 +1219,7 @@ Friend NotInheritable Class DossierExporter
     ''' </summary>
     Public Function MarkAsProcessed(token As String, dossierId As Long, partyId As Long) As Boolean
 
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString, Method.PATCH)
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
@@ -1254,7 +1253,7 @@ Friend NotInheritable Class DossierExporter
     Public Function CreateContact(token As String, dossierId As Integer, contact As NameKindRecord) As Integer
 
         Dim id As Long = 0
-        Dim client As New RestClient(_generalSettings.Port)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
         Dim request As New RestRequest(StringPool.GetString(-1662335472) & dossierId.ToString & StringPool.GetString(-1662330081), Method.POST)
         request.AddQueryParameter(StringPool.GetString(-1662335483), token)
         request.AddHeader(StringPool.GetString(-1662335155), StringPool.GetString(-1662335069))
@@ -1291,10 +1290,8 @@ Friend NotInheritable Class DossierExporter
         ServicePointManager.Expect100Continue = True
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-        Dim client As New RestClient(_generalSettings.Port)
-        ' Basic auth uses Name as the user and Host as the password, matching how the constructor
-        ' stored its arguments.
-        client.Authenticator = New HttpBasicAuthenticator(_generalSettings.Name, _generalSettings.Host)
+        Dim client As New RestClient(_generalSettings.ApiBaseUrl)
+        client.Authenticator = New HttpBasicAuthenticator(_generalSettings.ApiUser, _generalSettings.ApiPassword)
 
         Dim request As New RestRequest(StringPool.GetString(-1662329938), Method.POST)
         request.AddParameter(StringPool.GetString(-1662329932), _generalSettings.Database)
