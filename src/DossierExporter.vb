@@ -123,7 +123,7 @@ Friend NotInheritable Class DossierExporter
 
                             Dim summary As DossierSummary = admin.LoadDossierSummary(Id)
 
-                            dossierId = CreateRecord(auth.access_token, summary)
+                            dossierId = CreateDossier(auth.access_token, summary)
 
                             If dossierId > 0 Then
 
@@ -133,15 +133,15 @@ Friend NotInheritable Class DossierExporter
                                 ' The person is posted to the same path that FetchClientPage
                                 ' reads, with a role query parameter. The primary person and the
                                 ' partner use different pooled role values.
-                                clientId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
+                                clientId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
 
                                 If clientId > 0 Then
 
-                                    Dim note As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
+                                    Dim address As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
                                     ' partyId comes from the per-person sub-collection that
                                     ' FetchPersonDetail reads and PostRelation also writes to. The
                                     ' dossier item created later needs it.
-                                    partyId = PostNote(auth.access_token, dossierId, clientId, note)
+                                    partyId = PostAddress(auth.access_token, dossierId, clientId, address)
 
                                     If partyId > 0 Then
 
@@ -176,7 +176,7 @@ Friend NotInheritable Class DossierExporter
                                             Delay(1)
 
                                             details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
-                                            partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
+                                            partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                             If partnerId > 0 Then
 
@@ -249,7 +249,7 @@ Friend NotInheritable Class DossierExporter
                                 PostRelation(auth.access_token, dossierId, clientId, relation)
 
                                 details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
-                                partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
+                                partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                 If partnerId > 0 Then
 
@@ -527,17 +527,17 @@ Friend NotInheritable Class DossierExporter
 
                                 Dim summary As DossierSummary = admin.LoadDossierSummary(recordId)
 
-                                dossierId = CreateRecord(auth.access_token, summary)
+                                dossierId = CreateDossier(auth.access_token, summary)
 
                                 If dossierId > 0 Then
 
                                     details = admin.LoadPersonDetails(SearchCriteria._primaryNumber)
-                                    clientId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
+                                    clientId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
 
                                     If clientId > 0 Then
 
-                                        Dim note As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
-                                        partyId = PostNote(auth.access_token, dossierId, clientId, note)
+                                        Dim address As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
+                                        partyId = PostAddress(auth.access_token, dossierId, clientId, address)
 
                                         If partyId > 0 Then
 
@@ -553,7 +553,7 @@ Friend NotInheritable Class DossierExporter
                                             If SearchCriteria._secondaryCode.Length > 0 Then
 
                                                 details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
-                                                partnerId = UploadDocument(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
+                                                partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                                 If partnerId > 0 Then
 
@@ -767,7 +767,7 @@ Friend NotInheritable Class DossierExporter
     End Function
 
     ''' <summary>
-    ''' Same path as UploadDocument's POST. The GET lists the dossier's persons.
+    ''' Same path as CreatePerson's POST. The GET lists the dossier's persons.
     ''' </summary>
     Public Function FetchClientPage(token As String, dossierId As Integer) As ClientPage
 
@@ -818,7 +818,7 @@ Friend NotInheritable Class DossierExporter
     End Function
 
     ''' <summary>
-    ''' Reads the per-person sub-collection that PostNote and PostRelation write to.
+    ''' Reads the per-person sub-collection that PostAddress and PostRelation write to.
     ''' </summary>
     Public Function FetchPersonDetail(token As String, dossierId As Long, clientId As Long) As PersonDetail
 
@@ -837,7 +837,7 @@ Friend NotInheritable Class DossierExporter
     ''' header. Any other status returns 0 and is reported through LogErrorResponse: the body's
     ''' error list on 400, or the status alone otherwise.
     ''' </summary>
-    Public Function CreateRecord(token As String, summary As DossierSummary) As Long
+    Public Function CreateDossier(token As String, summary As DossierSummary) As Long
 
         Dim id As Long = 0
         Dim client As New RestClient(_generalSettings.ApiBaseUrl)
@@ -876,7 +876,7 @@ Friend NotInheritable Class DossierExporter
 
     End Function
 
-    Public Function UploadDocument(token As String, dossierId As Long, details As PersonDetails, role As String) As Long
+    Public Function CreatePerson(token As String, dossierId As Long, details As PersonDetails, role As String) As Long
 
         Dim id As Long = 0
         Dim client As New RestClient(_generalSettings.ApiBaseUrl)
@@ -1024,7 +1024,7 @@ Friend NotInheritable Class DossierExporter
     ''' <summary>
     ''' Posts to the same per-person path as PostRelation. The returned id serves as partyId.
     ''' </summary>
-    Public Function PostNote(token As String, dossierId As Long, clientId As Long, note As Address) As Long
+    Public Function PostAddress(token As String, dossierId As Long, clientId As Long, address As Address) As Long
 
         Dim id As Long = 0
         Dim client As New RestClient(_generalSettings.ApiBaseUrl)
@@ -1034,11 +1034,11 @@ Friend NotInheritable Class DossierExporter
         request.AddHeader(StringPool.GetString(-1662335155), StringPool.GetString(-1662335144))
         Dim settings As New JsonSerializerSettings
         settings.NullValueHandling = NullValueHandling.Ignore
-        request.AddParameter(StringPool.GetString(-1662335069), JsonConvert.SerializeObject(note, settings), ParameterType.RequestBody)
+        request.AddParameter(StringPool.GetString(-1662335069), JsonConvert.SerializeObject(address, settings), ParameterType.RequestBody)
         Dim response As IRestResponse = client.Execute(request)
 
         System.IO.File.AppendAllText(logpath, Date.Now.ToString & StringPool.GetString(-1662335734))
-        System.IO.File.AppendAllText(logpath, Date.Now.ToString & StringPool.GetString(-1662335075) & JsonConvert.SerializeObject(note, settings) & StringPool.GetString(-1662335000))
+        System.IO.File.AppendAllText(logpath, Date.Now.ToString & StringPool.GetString(-1662335075) & JsonConvert.SerializeObject(address, settings) & StringPool.GetString(-1662335000))
         System.IO.File.AppendAllText(logpath, Date.Now.ToString & StringPool.GetString(-1662335007) & CInt(response.StatusCode) & StringPool.GetString(-1662335030) & response.Content & StringPool.GetString(-1662335250))
 
         If response.StatusCode = HttpStatusCode.Created Then
