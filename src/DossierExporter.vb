@@ -108,7 +108,7 @@ Friend NotInheritable Class DossierExporter
                     If dossier._embedded Is Nothing Then
 
                         'try to find person
-                        Dim dossiers As DossierList = FetchDossierByBirthDate(auth.access_token, SearchCriteria._code, SearchCriteria._primaryDate)
+                        Dim dossiers As DossierList = FetchDossierByBirthDate(auth.access_token, SearchCriteria._lastName, SearchCriteria._birthDate)
 
                         ' No match on either search, so a new dossier is created. Each following
                         ' step runs only if the previous one returned an id above zero, because
@@ -129,7 +129,7 @@ Friend NotInheritable Class DossierExporter
 
                                 Delay(1)
 
-                                details = admin.LoadPersonDetails(SearchCriteria._primaryNumber)
+                                details = admin.LoadPersonDetails(SearchCriteria._personId)
                                 ' The person is posted to the same path that FetchClientPage
                                 ' reads, with a role query parameter. The primary person and the
                                 ' partner use different pooled role values.
@@ -137,7 +137,7 @@ Friend NotInheritable Class DossierExporter
 
                                 If clientId > 0 Then
 
-                                    Dim address As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
+                                    Dim address As Address = admin.LoadAddress(SearchCriteria._personId)
                                     ' partyId comes from the per-person sub-collection that
                                     ' FetchPersonDetail reads and PostRelation also writes to. The
                                     ' dossier item created later needs it.
@@ -157,36 +157,36 @@ Friend NotInheritable Class DossierExporter
                                         _generalSettings.Configure(StringPool.GetString(-1662333681), StringPool.GetString(-1662333748), StringPool.GetString(-1662333757), StringPool.GetString(-1662333733))
                                         auth = Authenticate()
 
-                                        Dim answer As AnswerPayload = admin.LoadPersonName(SearchCriteria._primaryNumber)
+                                        Dim answer As AnswerPayload = admin.LoadPersonName(SearchCriteria._personId)
                                         ' Answer, link and file are optional. A Nothing from the
                                         ' database skips that post without stopping the sequence,
                                         ' and their returned ids are not checked.
                                         If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, clientId, answer)
 
-                                        Dim link As NameKindPair = admin.LoadLink(SearchCriteria._primaryNumber)
+                                        Dim link As NameKindPair = admin.LoadLink(SearchCriteria._personId)
                                         If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, clientId, link)
 
-                                        Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._primaryNumber)
+                                        Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._personId)
                                         If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, clientId, filePayload)
 
-                                        ' Here a partner is added when _secondaryCode is set. The
-                                        ' existing-dossier branch checks _secondaryNumber instead.
-                                        If SearchCriteria._secondaryCode.Length > 0 Then
+                                        ' Here a partner is added when _partnerLastName is set. The
+                                        ' existing-dossier branch checks _partnerPersonId instead.
+                                        If SearchCriteria._partnerLastName.Length > 0 Then
 
                                             Delay(1)
 
-                                            details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
+                                            details = admin.LoadPersonDetails(SearchCriteria._partnerPersonId)
                                             partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                             If partnerId > 0 Then
 
-                                                answer = admin.LoadPersonName(SearchCriteria._secondaryNumber)
+                                                answer = admin.LoadPersonName(SearchCriteria._partnerPersonId)
                                                 If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, answer)
 
-                                                link = admin.LoadLink(SearchCriteria._secondaryNumber)
+                                                link = admin.LoadLink(SearchCriteria._partnerPersonId)
                                                 If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, link)
 
-                                                filePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
+                                                filePayload = admin.LoadFile(SearchCriteria._partnerPersonId)
                                                 If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, filePayload)
 
                                             End If
@@ -214,7 +214,7 @@ Friend NotInheritable Class DossierExporter
                             For Each client As ClientEntry In clients.GetClients()
 
                                 'Check if party already exists
-                                If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
+                                If SearchCriteria._lastName.Length > 0 And client.achternaam = SearchCriteria._lastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._birthDate.ToString(StringPool.GetString(-1662333610)) Then
 
                                     clientId = client.id
 
@@ -227,14 +227,14 @@ Friend NotInheritable Class DossierExporter
 
                                 End If
 
-                                If SearchCriteria._secondaryCode.Length > 0 And client.achternaam = SearchCriteria._secondaryCode And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._secondaryDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
+                                If SearchCriteria._partnerLastName.Length > 0 And client.achternaam = SearchCriteria._partnerLastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._partnerBirthDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
 
                             Next
 
                             ' The partner is added only when the primary person was found, no
                             ' partner matched in the dossier, and the local record has a partner
                             ' number.
-                            If clientId > 0 And partnerId = 0 And SearchCriteria._secondaryNumber > 0 Then
+                            If clientId > 0 And partnerId = 0 And SearchCriteria._partnerPersonId > 0 Then
 
                                 Delay(1)
 
@@ -248,18 +248,18 @@ Friend NotInheritable Class DossierExporter
                                 relation.type = StringPool.GetString(-1662333529)
                                 PostRelation(auth.access_token, dossierId, clientId, relation)
 
-                                details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
+                                details = admin.LoadPersonDetails(SearchCriteria._partnerPersonId)
                                 partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                 If partnerId > 0 Then
 
-                                    Dim partnerAnswer As AnswerPayload = admin.LoadPersonName(SearchCriteria._secondaryNumber)
+                                    Dim partnerAnswer As AnswerPayload = admin.LoadPersonName(SearchCriteria._partnerPersonId)
                                     If partnerAnswer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, partnerAnswer)
 
-                                    Dim partnerLink As NameKindPair = admin.LoadLink(SearchCriteria._secondaryNumber)
+                                    Dim partnerLink As NameKindPair = admin.LoadLink(SearchCriteria._partnerPersonId)
                                     If partnerLink IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, partnerLink)
 
-                                    Dim partnerFile As FilePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
+                                    Dim partnerFile As FilePayload = admin.LoadFile(SearchCriteria._partnerPersonId)
                                     If partnerFile IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, partnerFile)
 
                                 End If
@@ -370,7 +370,7 @@ Friend NotInheritable Class DossierExporter
 
                     For Each client As ClientEntry In clients.GetClients()
 
-                        If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
+                        If SearchCriteria._lastName.Length > 0 And client.achternaam = SearchCriteria._lastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._birthDate.ToString(StringPool.GetString(-1662333610)) Then
 
                             clientId = client.id
 
@@ -380,7 +380,7 @@ Friend NotInheritable Class DossierExporter
 
                         End If
 
-                        If SearchCriteria._secondaryCode.Length > 0 And client.achternaam = SearchCriteria._secondaryCode And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._secondaryDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
+                        If SearchCriteria._partnerLastName.Length > 0 And client.achternaam = SearchCriteria._partnerLastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._partnerBirthDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
 
                     Next
 
@@ -517,7 +517,7 @@ Friend NotInheritable Class DossierExporter
 
                         If dossier._embedded Is Nothing Then
 
-                            Dim dossiers As DossierList = FetchDossierByBirthDate(auth.access_token, SearchCriteria._code, SearchCriteria._primaryDate)
+                            Dim dossiers As DossierList = FetchDossierByBirthDate(auth.access_token, SearchCriteria._lastName, SearchCriteria._birthDate)
 
                             If dossiers._embedded Is Nothing Then
 
@@ -531,39 +531,39 @@ Friend NotInheritable Class DossierExporter
 
                                 If dossierId > 0 Then
 
-                                    details = admin.LoadPersonDetails(SearchCriteria._primaryNumber)
+                                    details = admin.LoadPersonDetails(SearchCriteria._personId)
                                     clientId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333675))
 
                                     If clientId > 0 Then
 
-                                        Dim address As Address = admin.LoadAddress(SearchCriteria._primaryNumber)
+                                        Dim address As Address = admin.LoadAddress(SearchCriteria._personId)
                                         partyId = PostAddress(auth.access_token, dossierId, clientId, address)
 
                                         If partyId > 0 Then
 
-                                            Dim answer As AnswerPayload = admin.LoadPersonName(SearchCriteria._primaryNumber)
+                                            Dim answer As AnswerPayload = admin.LoadPersonName(SearchCriteria._personId)
                                             If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, clientId, answer)
 
-                                            Dim link As NameKindPair = admin.LoadLink(SearchCriteria._primaryNumber)
+                                            Dim link As NameKindPair = admin.LoadLink(SearchCriteria._personId)
                                             If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, clientId, link)
 
-                                            Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._primaryNumber)
+                                            Dim filePayload As FilePayload = admin.LoadFile(SearchCriteria._personId)
                                             If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, clientId, filePayload)
 
-                                            If SearchCriteria._secondaryCode.Length > 0 Then
+                                            If SearchCriteria._partnerLastName.Length > 0 Then
 
-                                                details = admin.LoadPersonDetails(SearchCriteria._secondaryNumber)
+                                                details = admin.LoadPersonDetails(SearchCriteria._partnerPersonId)
                                                 partnerId = CreatePerson(auth.access_token, dossierId, details, StringPool.GetString(-1662333628))
 
                                                 If partnerId > 0 Then
 
-                                                    answer = admin.LoadPersonName(SearchCriteria._secondaryNumber)
+                                                    answer = admin.LoadPersonName(SearchCriteria._partnerPersonId)
                                                     If answer IsNot Nothing Then PostAnswer(auth.access_token, dossierId, partnerId, answer)
 
-                                                    link = admin.LoadLink(SearchCriteria._secondaryNumber)
+                                                    link = admin.LoadLink(SearchCriteria._partnerPersonId)
                                                     If link IsNot Nothing Then PostDocumentLink(auth.access_token, dossierId, partnerId, link)
 
-                                                    filePayload = admin.LoadFile(SearchCriteria._secondaryNumber)
+                                                    filePayload = admin.LoadFile(SearchCriteria._partnerPersonId)
                                                     If filePayload IsNot Nothing Then PostFile(auth.access_token, dossierId, partnerId, filePayload)
 
                                                 End If
@@ -584,7 +584,7 @@ Friend NotInheritable Class DossierExporter
 
                                 For Each client As ClientEntry In clients.GetClients()
 
-                                    If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
+                                    If SearchCriteria._lastName.Length > 0 And client.achternaam = SearchCriteria._lastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._birthDate.ToString(StringPool.GetString(-1662333610)) Then
 
                                         clientId = client.id
 
@@ -594,7 +594,7 @@ Friend NotInheritable Class DossierExporter
 
                                     End If
 
-                                    If SearchCriteria._secondaryCode.Length > 0 And client.achternaam = SearchCriteria._secondaryCode And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._secondaryDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
+                                    If SearchCriteria._partnerLastName.Length > 0 And client.achternaam = SearchCriteria._partnerLastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._partnerBirthDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
 
                                 Next
 
@@ -679,7 +679,7 @@ Friend NotInheritable Class DossierExporter
 
                         For Each client As ClientEntry In clients.GetClients()
 
-                            If SearchCriteria._code.Length > 0 And client.achternaam = SearchCriteria._code And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._primaryDate.ToString(StringPool.GetString(-1662333610)) Then
+                            If SearchCriteria._lastName.Length > 0 And client.achternaam = SearchCriteria._lastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._birthDate.ToString(StringPool.GetString(-1662333610)) Then
 
                                 clientId = client.id
 
@@ -689,7 +689,7 @@ Friend NotInheritable Class DossierExporter
 
                             End If
 
-                            If SearchCriteria._secondaryCode.Length > 0 And client.achternaam = SearchCriteria._secondaryCode And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._secondaryDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
+                            If SearchCriteria._partnerLastName.Length > 0 And client.achternaam = SearchCriteria._partnerLastName And client.geboortedatum.ToString(StringPool.GetString(-1662333610)) = SearchCriteria._partnerBirthDate.ToString(StringPool.GetString(-1662333610)) Then partnerId = client.id
 
                         Next
 

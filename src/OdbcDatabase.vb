@@ -176,16 +176,16 @@ Public NotInheritable Class OdbcDatabase
                 reader = command.ExecuteReader()
                 If reader.HasRows Then
                     If reader.Read() Then
-                        If Not IsDBNull(reader.GetValue(0)) Then record._code = CStr(reader.GetValue(0))
-                        If Not IsDBNull(reader.GetValue(1)) Then record._primaryDate = CDate(reader.GetValue(1))
+                        If Not IsDBNull(reader.GetValue(0)) Then record._lastName = CStr(reader.GetValue(0))
+                        If Not IsDBNull(reader.GetValue(1)) Then record._birthDate = CDate(reader.GetValue(1))
                         If Not IsDBNull(reader.GetValue(2)) Then record._primaryText = CStr(reader.GetValue(2))
-                        If Not IsDBNull(reader.GetValue(4)) Then record._primaryNumber = CLng(reader.GetValue(4))
+                        If Not IsDBNull(reader.GetValue(4)) Then record._personId = CLng(reader.GetValue(4))
                         If Not IsDBNull(reader.GetValue(5)) Then record._note = CStr(reader.GetValue(5))
                     End If
                     If reader.Read() Then
-                        If Not IsDBNull(reader.GetValue(0)) Then record._secondaryCode = CStr(reader.GetValue(0))
-                        If Not IsDBNull(reader.GetValue(1)) Then record._secondaryDate = CDate(reader.GetValue(1))
-                        If Not IsDBNull(reader.GetValue(4)) Then record._secondaryNumber = CLng(reader.GetValue(4))
+                        If Not IsDBNull(reader.GetValue(0)) Then record._partnerLastName = CStr(reader.GetValue(0))
+                        If Not IsDBNull(reader.GetValue(1)) Then record._partnerBirthDate = CDate(reader.GetValue(1))
+                        If Not IsDBNull(reader.GetValue(4)) Then record._partnerPersonId = CLng(reader.GetValue(4))
                     End If
                 End If
                 reader.Close()
