@@ -1,22 +1,21 @@
 Imports System.Text
 
 Public NotInheritable Class IniSettings
-    Public Shared Function ReadSetting(ByVal pstr_Input As String, ByVal pstr_key As String, ByVal pstr_CryptoInit As String, ByVal id_field As String) As String
-        Dim i_Buffer As Int32
-        Dim System_String As String
-        Dim Out_String As New StringBuilder(500)
+    Public Shared Function ReadSetting(ByVal fileName As String, ByVal section As String, ByVal key As String, ByVal defaultValue As String) As String
+        Dim value As String
+        Dim buffer As New StringBuilder(500)
 
-        i_Buffer = DataAccess.GetPrivateProfileString(pstr_key, pstr_CryptoInit, String.Empty, Out_String, Out_String.Capacity, pstr_Input)
+        DataAccess.GetPrivateProfileString(section, key, String.Empty, buffer, buffer.Capacity, fileName)
 
-        System_String = Out_String.ToString()
-        If Len(System_String) = 0 Then System_String = id_field
+        value = buffer.ToString()
+        If Len(value) = 0 Then value = defaultValue
 
-        Return System_String
+        Return value
     End Function
 
-    Public Shared Function TrySaveSetting(ByVal pstr_Input As String, ByVal pstr_key As String, ByVal pstr_CryptoInit As String, ByVal id_field As String) As Boolean
+    Public Shared Function TrySaveSetting(ByVal fileName As String, ByVal section As String, ByVal key As String, ByVal value As String) As Boolean
         Try
-            DataAccess.WritePrivateProfileString(pstr_key, pstr_CryptoInit, id_field, pstr_Input)
+            DataAccess.WritePrivateProfileString(section, key, value, fileName)
             Return True
 
         Catch ex As Exception
@@ -26,7 +25,7 @@ Public NotInheritable Class IniSettings
     End Function
 
     Public Shared Function ShiftCharacterCodes(ByVal as_InString As String) As String
-        Dim ls_OutString As String = String.Empty
+        Dim shiftedCode As String = String.Empty
         Dim l_Length As Int32
         Dim i_Counter As Int32
 
@@ -34,11 +33,11 @@ Public NotInheritable Class IniSettings
         l_Length = Len(as_InString)
         For i_Counter = 1 To l_Length
             If Asc(Mid(as_InString, i_Counter, 1)) < 128 Then
-                ls_OutString = Asc(Mid(as_InString, i_Counter, 1)) + 128
+                shiftedCode = Asc(Mid(as_InString, i_Counter, 1)) + 128
             ElseIf Asc(Mid(as_InString, i_Counter, 1)) > 128 Then
-                ls_OutString = Asc(Mid(as_InString, i_Counter, 1)) - 128
+                shiftedCode = Asc(Mid(as_InString, i_Counter, 1)) - 128
             End If
-            Mid(as_InString, i_Counter, 1) = Chr(ls_OutString)
+            Mid(as_InString, i_Counter, 1) = Chr(shiftedCode)
         Next i_Counter
 
         ShiftCharacterCodes = as_InString
