@@ -9,7 +9,8 @@ Imports RestSharp.Authenticators
 ''' <summary>
 ''' Exports local client records into dossiers on the REST service. Every request builds its own
 ''' RestClient on _generalSettings.ApiBaseUrl, so changing ApiBaseUrl, ApiUser or ApiPassword
-''' redirects every later call on this instance. Outcome text for the current record collects in result and is written to that
+''' redirects every later call on this instance.
+''' Outcome text for the current record collects in result and is written to that
 ''' record's file at the end.
 ''' </summary>
 Friend NotInheritable Class DossierExporter
@@ -346,8 +347,8 @@ Friend NotInheritable Class DossierExporter
                 _clientIdentifier = _rawBsn.Substring(_rawBsn.Length - 1)
 
                 ' Switching credentials changes ApiUser, ApiPassword and ApiBaseUrl together, and the
-                ' requests below go to ApiBaseUrl2 with a token that it issued. ExportDossier does not set
-                ' the first set back; ExportAllDossiers restores it for the next record.
+                ' requests below go to ApiBaseUrl2 with a token that it issued. ExportDossier does
+                ' not set the first set back; ExportAllDossiers restores it for the next record.
                 If _clientIdentifier = StringPool.GetString(-1662336241) Then
                     _generalSettings.ApiUser = My.Settings.Username2
                     _generalSettings.ApiPassword = IniSettings.ShiftCharacterCodes(My.Settings.Password2)
